@@ -191,7 +191,7 @@ Public Class HugeInt
 #End Region
 #Region "Operator overloads"
 #Region "Plus"
-    Overloads Shared Operator +(ByVal left As HugeInt, ByVal right) As HugeInt
+    Overloads Shared Operator +(ByVal left As HugeInt, ByVal right As Object) As HugeInt
         Dim int1 As New HugeInt(CType(left, String))
         Dim int2 As New HugeInt()
         ' When right is a HugeInt, int2 is the caller's own object, so the changes to its _digits
@@ -239,7 +239,7 @@ Public Class HugeInt
     End Operator
 #End Region
 #Region "Minus"
-    Overloads Shared Operator -(ByVal left As HugeInt, ByVal right) As HugeInt
+    Overloads Shared Operator -(ByVal left As HugeInt, ByVal right As Object) As HugeInt
         Dim int1 As New HugeInt(CType(left, String))
         Dim int2 As New HugeInt()
         int2 = TryCast(right, HugeInt)
@@ -288,7 +288,7 @@ Public Class HugeInt
     End Operator
 #End Region
 #Region "Multiply"
-    Overloads Shared Operator *(ByVal left As HugeInt, ByVal right) As HugeInt
+    Overloads Shared Operator *(ByVal left As HugeInt, ByVal right As Object) As HugeInt
         ' Multiplication is repeated addition that counts int2 down to "1". A zero operand would
         ' never reach 1, so it returns early.
         If left.ToString() = "0" Or right.ToString() = "0" Then
@@ -354,7 +354,7 @@ Public Class HugeInt
     ''' * 2 = 4, then 4 * 2 = 8. The loop stops only when the counter reaches 1, so the exponent
     ''' must be 1 or more.
     ''' </summary>
-    Overloads Shared Operator ^(ByVal left As HugeInt, ByVal right) As HugeInt
+    Overloads Shared Operator ^(ByVal left As HugeInt, ByVal right As Object) As HugeInt
         Dim int1 As New HugeInt(CType(left, String))
         Dim int2 As New HugeInt()
         int2 = TryCast(right, HugeInt)

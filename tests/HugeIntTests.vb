@@ -1,0 +1,63 @@
+Public Class HugeIntTests
+    Private Shared Function H(ByVal s As String) As HugeInt.HugeInt
+        Return New HugeInt.HugeInt(s)
+    End Function
+
+    <Fact>
+    Sub BuildsFromTextAndNumbersAndPrints()
+        Assert.Equal("42", H("0042").ToString())
+        Assert.Equal("0042", H("0042").ToString(True))
+        Assert.Equal("12", H("12.7").ToString())
+        Assert.Equal("123", New HugeInt.HugeInt(123).ToString())
+        Assert.Equal("-9000000000", New HugeInt.HugeInt(-9000000000L).ToString())
+    End Sub
+
+    <Fact>
+    Sub ConvertsBackToNumbersAndString()
+        Assert.Equal(123, CType(H("123"), Integer))
+        Assert.Equal(-9000000000L, CType(H("-9000000000"), Long))
+        Assert.Equal(42.0, CType(H("42"), Double))
+        Assert.Equal("77", CType(H("77"), String))
+        Assert.Equal(0, CType(H("99999999999"), Integer))
+    End Sub
+
+    <Fact>
+    Sub Adds()
+        Assert.Equal("1111111110111111111011111111100", (H("123456789012345678901234567890") + H("987654321098765432109876543210")).ToString())
+    End Sub
+
+    <Fact>
+    Sub Subtracts()
+        Assert.Equal("35", (H("52") - H("17")).ToString())
+        Assert.Equal("-35", (H("17") - H("52")).ToString())
+    End Sub
+
+    <Fact>
+    Sub Multiplies()
+        Assert.Equal("5535", (H("123") * H("45")).ToString())
+    End Sub
+
+    <Fact>
+    Sub RaisesToAPower()
+        Assert.Equal("18446744073709551616", (H("2") ^ H("64")).ToString())
+    End Sub
+
+    <Fact>
+    Sub Divides()
+        Assert.Equal("100", (H("1000") / H("10")).ToString())
+        Assert.Equal("0", (H("1000") / H("0")).ToString())
+    End Sub
+
+    <Fact>
+    Sub Compares()
+        Assert.True(H("531") > H("529"))
+        Assert.False(H("529") > H("531"))
+        Assert.True(H("529") = H("529"))
+        Assert.True(H("529") <> H("531"))
+    End Sub
+
+    <Fact>
+    Sub CountsDigits()
+        Assert.Equal("5", HugeInt.HugeInt.Length(H("12345")).ToString())
+    End Sub
+End Class
