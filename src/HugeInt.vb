@@ -22,9 +22,6 @@ Public Class HugeInt
         ' Only the text before the first "." is kept, so "12.7" becomes 12 by truncation.
         Dim ar() As String = number.Split(".")
         number = ar(0)
-        ' The array is sized before a leading "-" is removed, so a negative number ends with one
-        ' Nothing entry. Callers remove these with RemoveNothing.
-        ReDim _digits(number.Length - 1)
         Dim cnt As Integer = 0
         ' For an empty string number(0) throws. The exception is caught, leaving an empty digit
         ' array.
@@ -36,6 +33,7 @@ Public Class HugeInt
         Catch ex As Exception
 
         End Try
+        ReDim _digits(number.Length - 1)
 
         For Each digit As String In number
             _digits(cnt) = digit
@@ -67,7 +65,7 @@ Public Class HugeInt
         If ZeroesAtBeginning = False Then
             Dim cutTo As Integer = 0
             Dim cutTool As Boolean = True
-            If _digits.Length = 1 And _digits(0) = "0" Then
+            If _digits.Length > 0 AndAlso String.Join("", _digits).Trim("0") = "" Then
                 Return "0"
             End If
             For Each d As String In _digits
@@ -79,9 +77,7 @@ Public Class HugeInt
                 End If
                 cutTo += 1
             Next
-            ' tm has one slot more than is copied, so the trimmed array ends with a Nothing entry.
-            ' For example, "0","4","2" becomes "4","2",Nothing.
-            Dim tm(_digits.Length - cutTo) As String
+            Dim tm(_digits.Length - cutTo - 1) As String
 
             Array.Copy(_digits, cutTo, tm, 0, (_digits.Length - cutTo))
             _digits = tm
@@ -99,13 +95,12 @@ Public Class HugeInt
     End Function
 
     ''' <summary>
-    ''' Equal means the same sign flag and the same digit text after Nothing entries are dropped.
-    ''' Leading zeros are compared too, so "007" and "7" differ.
+    ''' Equal means the same printed value, so leading zeros and Nothing entries don't count.
     ''' </summary>
     Shared Shadows Function Equals(ByVal obj As Object, ByVal obj2 As Object) As Boolean
         Dim int1 As HugeInt = TryCast(obj, HugeInt)
         Dim int2 As HugeInt = TryCast(obj2, HugeInt)
-        If int1.signed = int2.signed And String.Join("", RemoveNothing(int1._digits)) = String.Join("", RemoveNothing(int2._digits)) Then
+        If CType(int1, String) = CType(int2, String) Then
             Return True
         Else
             Return False
@@ -345,7 +340,9 @@ Public Class HugeInt
 #End Region
 #Region "Unary Minus"
     Overloads Shared Operator -(ByVal int As HugeInt) As HugeInt
-        Return New HugeInt("-" & CType(int, String))
+        Dim str As String = CType(int, String).TrimStart("-")
+        If int.signed Or str = "0" Then Return New HugeInt(str)
+        Return New HugeInt("-" & str)
     End Operator
 #End Region
 #Region "Power"
@@ -393,12 +390,13 @@ Public Class HugeInt
 #End Region
 #Region "Greater than"
     ''' <summary>
-    ''' Compares digit count first, then the digit text. A longer array counts as larger, so leading
-    ''' zeros or Nothing entries left in an array change the result.
+    ''' Compares the signs first, then the digit count of the trimmed digits, then the digit text.
     ''' </summary>
     Overloads Shared Operator >(ByVal left As HugeInt, ByVal right As HugeInt) As Boolean
-        left._digits = RemoveNothing(left._digits)
-        right._digits = RemoveNothing(right._digits)
+        If left.signed <> right.signed Then Return right.signed
+        If left.signed Then Return -right > -left
+        left = New HugeInt(CType(left, String))
+        right = New HugeInt(CType(right, String))
 
         If left._digits.Length > right._digits.Length Then
             Return True
@@ -426,10 +424,10 @@ Public Class HugeInt
 #End Region
 #Region "Less than"
     ''' <summary>
-    ''' Defined as the negation of &gt;, so equal values also return True.
+    ''' Strictly less: neither &gt; nor equal.
     ''' </summary>
     Overloads Shared Operator <(ByVal left As HugeInt, ByVal right As HugeInt) As Boolean
-        If left > right Then
+        If left > right Or left = right Then
             Return False
         Else
             Return True

@@ -10,6 +10,13 @@ Public Class HugeIntTests
         Assert.Equal("12", H("12.7").ToString())
         Assert.Equal("123", New HugeInt.HugeInt(123).ToString())
         Assert.Equal("-9000000000", New HugeInt.HugeInt(-9000000000L).ToString())
+        Assert.Equal("0", H("000").ToString())
+    End Sub
+
+    <Fact>
+    Sub EmptyTextPrintsEmptyAndActsAsZero()
+        Assert.Equal("", H("").ToString())
+        Assert.Equal("5", (H("") + H("5")).ToString())
     End Sub
 
     <Fact>
@@ -49,15 +56,27 @@ Public Class HugeIntTests
     End Sub
 
     <Fact>
-    Sub Compares()
+    Sub ComparesAcrossSignsEqualValuesAndLeadingZeros()
         Assert.True(H("531") > H("529"))
         Assert.False(H("529") > H("531"))
-        Assert.True(H("529") = H("529"))
+        Assert.True(H("-3") > H("-5"))
+        Assert.False(H("-1000") > H("5"))
+        Assert.True(H("-1000") < H("5"))
+        Assert.False(H("007") > H("10"))
+        Assert.False(H("10") - H("1") > H("10"))
+        Assert.False(H("5") < H("5"))
+        Assert.True(H("007") = H("7"))
+        Assert.True(HugeInt.HugeInt.Equals(H("007"), H("7")))
+        Assert.False(H("-7") = H("7"))
         Assert.True(H("529") <> H("531"))
     End Sub
 
     <Fact>
     Sub CountsDigits()
         Assert.Equal("5", HugeInt.HugeInt.Length(H("12345")).ToString())
+        Assert.Equal("2", HugeInt.HugeInt.Length(H("-12")).ToString())
+        Dim trimmed As HugeInt.HugeInt = H("0042")
+        trimmed.ToString()
+        Assert.Equal("2", HugeInt.HugeInt.Length(trimmed).ToString())
     End Sub
 End Class
