@@ -189,12 +189,10 @@ Public Class HugeInt
     Overloads Shared Operator +(ByVal left As HugeInt, ByVal right As Object) As HugeInt
         Dim int1 As New HugeInt(CType(left, String))
         Dim int2 As New HugeInt()
-        ' When right is a HugeInt, int2 is the caller's own object, so the changes to its _digits
-        ' below are visible to the caller.
         int2 = TryCast(right, HugeInt)
         If int2 Is Nothing Then
             Try
-                int2 = CType(right, HugeInt)
+                int2 = CType(CStr(right), HugeInt)
             Catch ex As ArgumentException
                 Throw New Exception("Invalid RValue or Type", New ArgumentException("Invalid RValue or Type", "right"))
             Catch ex As Exception
@@ -203,16 +201,16 @@ Public Class HugeInt
         End If
 
         int1._digits = RemoveNothing(int1._digits)
-        int2._digits = RemoveNothing(int2._digits)
+        int2 = New HugeInt(CType(int2, String))
         ' Pads the shorter array with leading zeros so index i is the same place value in both, as
         ' "999" and "001".
         MakeEqualWithZero(int1._digits, int2._digits)
         ' With mixed signs, the sum is handed to subtraction.
         If int1.signed And Not int2.signed Then
-            Return int2 - int1
+            Return int2 - -int1
         ElseIf Not int1.signed And int2.signed Then
-            Return int1 - int2
-        ElseIf Not int1.signed And Not int2.signed Then
+            Return int1 - -int2
+        Else
             ' Reversed so index 0 is the units digit and carries move toward higher indexes.
             Array.Reverse(int1._digits)
             Array.Reverse(int2._digits)
@@ -230,7 +228,7 @@ Public Class HugeInt
         If int1.signed And int2.signed Then
             int1.signed = True
         End If
-        Return int1
+        Return New HugeInt(CType(int1, String))
     End Operator
 #End Region
 #Region "Minus"
@@ -240,7 +238,7 @@ Public Class HugeInt
         int2 = TryCast(right, HugeInt)
         If int2 Is Nothing Then
             Try
-                int2 = CType(right, HugeInt)
+                int2 = CType(CStr(right), HugeInt)
             Catch ex As ArgumentException
                 Throw New Exception("Invalid RValue or Type", New ArgumentException("Invalid RValue or Type", "right"))
             Catch ex As Exception
@@ -249,17 +247,17 @@ Public Class HugeInt
         End If
 
         int1._digits = RemoveNothing(int1._digits)
-        int2._digits = RemoveNothing(int2._digits)
+        int2 = New HugeInt(CType(int2, String))
         ' a - (-b) is handled as a + b.
         If Not int1.signed And int2.signed Then
-            Return int1 + int2
+            Return int1 + -int2
         ElseIf Not int1.signed And Not int2.signed Then
             ' Magnitudes are compared first so Subtract always takes the larger value as x.
             If int1 > int2 Then
                 MakeEqualWithZero(int1._digits, int2._digits)
                 int1._digits = RemoveNothing(int1._digits)
                 int2._digits = RemoveNothing(int2._digits)
-                Return Subtract(int1, int2)
+                Return New HugeInt(CType(Subtract(int1, int2), String))
             ElseIf int1 < int2 Then
                 MakeEqualWithZero(int1._digits, int2._digits)
                 int1._digits = RemoveNothing(int1._digits)
@@ -273,10 +271,10 @@ Public Class HugeInt
             End If
         End If
         If int1.signed And Not int2.signed Then
-            Return -(int1 + int2)
+            Return -(-int1 + int2)
         ElseIf int1.signed And int2.signed Then
             ' (-a) - (-b) is the same as b - a.
-            Return Subtract(int2, int1)
+            Return -int2 - -int1
         Else
             Return Nothing
         End If

@@ -40,6 +40,44 @@ Public Class HugeIntTests
     End Sub
 
     <Fact>
+    Sub AddsAndSubtractsAcrossSignsAndEqualValues()
+        Assert.Equal("-2", (H("-5") + H("3")).ToString())
+        Assert.Equal("2", (H("5") + H("-3")).ToString())
+        Assert.Equal("-8", (H("-5") + H("-3")).ToString())
+        Assert.Equal("8", (H("5") - H("-3")).ToString())
+        Assert.Equal("-8", (H("-5") - H("3")).ToString())
+        Assert.Equal("-2", (H("-5") - H("-3")).ToString())
+        Assert.Equal("0", (H("5") - H("5")).ToString())
+        Assert.Equal("4", HugeInt.HugeInt.Length(H("999") + H("1")).ToString())
+        Assert.Equal("3", HugeInt.HugeInt.Length(H("1000") - H("1")).ToString())
+    End Sub
+
+    <Fact>
+    Sub NegatesNegativeZeroAndPositive()
+        Assert.Equal("5", (-H("-5")).ToString())
+        Assert.Equal("0", (-H("0")).ToString())
+        Assert.Equal("-5", (-H("5")).ToString())
+    End Sub
+
+    <Fact>
+    Sub LeavesTheRightOperandUnchanged()
+        Dim b As HugeInt.HugeInt = H("12")
+        Dim c As HugeInt.HugeInt = H("100") + b
+        Dim d As HugeInt.HugeInt = H("52")
+        Dim e As HugeInt.HugeInt = H("17") - d
+        Assert.Equal("12", b.ToString())
+        Assert.Equal("52", d.ToString())
+    End Sub
+
+    <Fact>
+    Sub TakesAPlainNumberOnTheRight()
+        Assert.Equal("12", (H("5") + 7).ToString())
+        Assert.Equal("-2", (H("5") - 7L).ToString())
+        Assert.Equal("17", (H("5") + "12").ToString())
+        Assert.Throws(Of Exception)(Function() H("5") + New Object())
+    End Sub
+
+    <Fact>
     Sub Multiplies()
         Assert.Equal("5535", (H("123") * H("45")).ToString())
     End Sub
