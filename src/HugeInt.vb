@@ -284,15 +284,12 @@ Public Class HugeInt
     Overloads Shared Operator *(ByVal left As HugeInt, ByVal right As Object) As HugeInt
         ' Multiplication is repeated addition that counts int2 down to "1". A zero operand would
         ' never reach 1, so it returns early.
-        If left.ToString() = "0" Or right.ToString() = "0" Then
-            Return New HugeInt("0")
-        End If
         Dim int1 As New HugeInt(CType(left, String))
         Dim int2 As New HugeInt()
-        int2 = New HugeInt(CType(TryCast(right, HugeInt), String))
+        int2 = TryCast(right, HugeInt)
         If int2 Is Nothing Then
             Try
-                int2 = CType(right, HugeInt)
+                int2 = CType(CStr(right), HugeInt)
             Catch ex As ArgumentException
                 Throw New Exception("Invalid RValue or Type", New ArgumentException("Invalid RValue or Type", "right"))
             Catch ex As Exception
@@ -301,7 +298,14 @@ Public Class HugeInt
         End If
 
         int1._digits = RemoveNothing(int1._digits)
-        int2._digits = RemoveNothing(int2._digits)
+        int2 = New HugeInt(CType(int2, String))
+        If int1.ToString() = "0" Or int2.ToString() = "0" Then
+            Return New HugeInt("0")
+        End If
+        ' The result is negative exactly when one sign flag is set; the loop works on magnitudes.
+        Dim negative As Boolean = int1.signed <> int2.signed
+        int1.signed = False
+        int2.signed = False
         ' Swapped so the loop count is the smaller operand. The cost grows with its value, not its
         ' length. For example, 4 * 3 adds 4 twice to reach 12.
         If int1 < int2 Then
@@ -327,8 +331,7 @@ Public Class HugeInt
             int1 = New HugeInt(CType(int1, String))
         Loop
         int2 += New HugeInt("1")
-        ' The result is negative exactly when one sign flag is set.
-        If (int1.signed And Not int2.signed) Or (Not int1.signed And int2.signed) Then
+        If negative Then
             int1.signed = True
         Else
             int1.signed = False
@@ -346,8 +349,8 @@ Public Class HugeInt
 #Region "Power"
     ''' <summary>
     ''' Raises to a power by repeated multiplication, doing right - 1 multiplications; 2 ^ 3 gives 2
-    ''' * 2 = 4, then 4 * 2 = 8. The loop stops only when the counter reaches 1, so the exponent
-    ''' must be 1 or more.
+    ''' * 2 = 4, then 4 * 2 = 8. The loop stops only when the counter reaches 1, so an exponent of 0
+    ''' returns 1 early and a negative exponent is not handled.
     ''' </summary>
     Overloads Shared Operator ^(ByVal left As HugeInt, ByVal right As Object) As HugeInt
         Dim int1 As New HugeInt(CType(left, String))
@@ -355,7 +358,7 @@ Public Class HugeInt
         int2 = TryCast(right, HugeInt)
         If int2 Is Nothing Then
             Try
-                int2 = CType(right, HugeInt)
+                int2 = CType(CStr(right), HugeInt)
             Catch ex As ArgumentException
                 Throw New Exception("Invalid RValue or Type", New ArgumentException("Invalid RValue or Type", "right"))
             Catch ex As Exception
@@ -365,6 +368,7 @@ Public Class HugeInt
 
         int1._digits = RemoveNothing(int1._digits)
         int2._digits = RemoveNothing(int2._digits)
+        If int2.ToString() = "0" Then Return New HugeInt("1")
         Dim temp As New HugeInt(CType(int1, String))
         Dim copy As New HugeInt(CType(int1, String))
         Do Until int2 = "1"
@@ -445,13 +449,10 @@ Public Class HugeInt
 
 #Region "Divide"
     ''' <summary>
-    ''' Division is repeated subtraction that returns only the quotient. Dividing by zero, or by a
-    ''' larger right operand, returns 0 instead of throwing.
+    ''' Division is repeated subtraction that returns only the quotient, truncated toward zero.
+    ''' Dividing by zero, or by a right operand of larger magnitude, returns 0 instead of throwing.
     ''' </summary>
     Overloads Shared Operator /(ByVal left As HugeInt, ByVal right As HugeInt) As HugeInt
-        If left.ToString() = "0" Or right.ToString() = "0" Or right > left Then
-            Return New HugeInt("0")
-        End If
         Dim int1 As New HugeInt(CType(left, String))
         Dim dt As New HugeInt("0")
         Dim int2 As New HugeInt()
@@ -468,6 +469,13 @@ Public Class HugeInt
 
         int1._digits = RemoveNothing(int1._digits)
         int2._digits = RemoveNothing(int2._digits)
+        ' The quotient is negative exactly when one sign flag is set; the loop works on magnitudes.
+        Dim negative As Boolean = int1.signed <> int2.signed
+        int1.signed = False
+        int2.signed = False
+        If int1.ToString() = "0" Or int2.ToString() = "0" Or int2 > int1 Then
+            Return New HugeInt("0")
+        End If
         If int1 < int2 Then
             Dim tmpdivby As HugeInt = int1
             int1 = int2
@@ -480,9 +488,9 @@ Public Class HugeInt
         int2._digits = RemoveNothing(int2._digits)
         ' Any exception inside the loop is swallowed, and the count reached so far is returned.
         Try
-            ' Counts subtractions of the divisor while the value stays above zero. For example, 6
-            ' / 2 goes 6, 4, 2, 0, giving 3.
-            Do Until Not int1 > "0"
+            ' Counts subtractions of the divisor while what is left is at least the divisor. For
+            ' example, 7 / 2 goes 7, 5, 3, 1, giving 3.
+            Do Until int1 < int2
 
                 int1 -= temp
                 dt += New HugeInt("1")
@@ -499,10 +507,10 @@ Public Class HugeInt
 
         End Try
         Try
-            If (int1.signed And Not int2.signed) Or (Not int1.signed And int2.signed) Then
-                int1.signed = True
+            If negative Then
+                dt.signed = True
             Else
-                int1.signed = False
+                dt.signed = False
             End If
         Catch ex As Exception
 

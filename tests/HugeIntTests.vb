@@ -74,6 +74,8 @@ Public Class HugeIntTests
         Assert.Equal("12", (H("5") + 7).ToString())
         Assert.Equal("-2", (H("5") - 7L).ToString())
         Assert.Equal("17", (H("5") + "12").ToString())
+        Assert.Equal("12", (H("4") * 3).ToString())
+        Assert.Equal("81", (H("3") ^ 4).ToString())
         Assert.Throws(Of Exception)(Function() H("5") + New Object())
     End Sub
 
@@ -83,14 +85,38 @@ Public Class HugeIntTests
     End Sub
 
     <Fact>
+    Sub MultipliesAcrossSignsAndZero()
+        Assert.Equal("0", (H("5") * H("0")).ToString())
+        Assert.Equal("-12", (H("-4") * H("3")).ToString())
+        Assert.Equal("-12", (H("4") * H("-3")).ToString())
+        Assert.Equal("12", (H("-4") * H("-3")).ToString())
+    End Sub
+
+    <Fact>
     Sub RaisesToAPower()
         Assert.Equal("18446744073709551616", (H("2") ^ H("64")).ToString())
+    End Sub
+
+    <Fact>
+    Sub RaisesToExponentZeroAndANegativeBase()
+        Assert.Equal("1", (H("2") ^ H("0")).ToString())
+        Assert.Equal("-8", (H("-2") ^ H("3")).ToString())
+        Assert.Equal("4", (H("-2") ^ H("2")).ToString())
     End Sub
 
     <Fact>
     Sub Divides()
         Assert.Equal("100", (H("1000") / H("10")).ToString())
         Assert.Equal("0", (H("1000") / H("0")).ToString())
+    End Sub
+
+    <Fact>
+    Sub DividesExactAndInexactAcrossSigns()
+        Assert.Equal("14", (H("100") / H("7")).ToString())
+        Assert.Equal("-3", (H("-6") / H("2")).ToString())
+        Assert.Equal("-3", (H("6") / H("-2")).ToString())
+        Assert.Equal("3", (H("-6") / H("-2")).ToString())
+        Assert.Equal("-3", (H("-7") / H("2")).ToString())
     End Sub
 
     <Fact>
