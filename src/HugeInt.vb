@@ -454,7 +454,7 @@ Public Class HugeInt
     ''' </summary>
     Overloads Shared Operator /(ByVal left As HugeInt, ByVal right As HugeInt) As HugeInt
         Dim int1 As New HugeInt(CType(left, String))
-        Dim dt As New HugeInt("0")
+        Dim quotient As New HugeInt("0")
         Dim int2 As New HugeInt()
         int2 = New HugeInt(CType(right, String))
         If int2 Is Nothing Then
@@ -493,31 +493,31 @@ Public Class HugeInt
             Do Until int1 < int2
 
                 int1 -= temp
-                dt += New HugeInt("1")
+                quotient += New HugeInt("1")
 
                 int1._digits = RemoveNothing(int1._digits)
                 int2._digits = RemoveNothing(int2._digits)
-                dt._digits = RemoveNothing(dt._digits)
+                quotient._digits = RemoveNothing(quotient._digits)
 
                 temp = New HugeInt(CType(copy, String))
                 int1 = New HugeInt(CType(int1, String))
-                dt = New HugeInt(CType(dt, String))
+                quotient = New HugeInt(CType(quotient, String))
             Loop
         Catch ex As Exception
 
         End Try
         Try
             If negative Then
-                dt.signed = True
+                quotient.signed = True
             Else
-                dt.signed = False
+                quotient.signed = False
             End If
         Catch ex As Exception
 
         End Try
 
 
-        Return dt
+        Return quotient
     End Operator
 #End Region
 
