@@ -309,9 +309,9 @@ Public Class HugeInt
         ' Swapped so the loop count is the smaller operand. The cost grows with its value, not its
         ' length. For example, 4 * 3 adds 4 twice to reach 12.
         If int1 < int2 Then
-            Dim tmpdivby As HugeInt = int1
+            Dim smaller As HugeInt = int1
             int1 = int2
-            int2 = tmpdivby
+            int2 = smaller
         End If
 
         Dim temp As New HugeInt(CType(int1, String))
@@ -477,9 +477,9 @@ Public Class HugeInt
             Return New HugeInt("0")
         End If
         If int1 < int2 Then
-            Dim tmpdivby As HugeInt = int1
+            Dim smaller As HugeInt = int1
             int1 = int2
-            int2 = tmpdivby
+            int2 = smaller
         End If
 
         Dim temp As New HugeInt(CType(int2, String))
