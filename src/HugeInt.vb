@@ -64,16 +64,12 @@ Public Class HugeInt
         Dim str As String = ""
         If ZeroesAtBeginning = False Then
             Dim cutTo As Integer = 0
-            Dim cutTool As Boolean = True
             If _digits.Length > 0 AndAlso String.Join("", _digits).Trim("0") = "" Then
                 Return "0"
             End If
             For Each d As String In _digits
                 If d <> "0" Then
-                    cutTool = False
                     Exit For
-                Else
-                    cutTool = True
                 End If
                 cutTo += 1
             Next
