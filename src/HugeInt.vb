@@ -184,8 +184,7 @@ Public Class HugeInt
 #Region "Plus"
     Overloads Shared Operator +(ByVal left As HugeInt, ByVal right As Object) As HugeInt
         Dim int1 As New HugeInt(CType(left, String))
-        Dim int2 As New HugeInt()
-        int2 = TryCast(right, HugeInt)
+        Dim int2 As HugeInt = TryCast(right, HugeInt)
         If int2 Is Nothing Then
             Try
                 int2 = CType(CStr(right), HugeInt)
@@ -230,8 +229,7 @@ Public Class HugeInt
 #Region "Minus"
     Overloads Shared Operator -(ByVal left As HugeInt, ByVal right As Object) As HugeInt
         Dim int1 As New HugeInt(CType(left, String))
-        Dim int2 As New HugeInt()
-        int2 = TryCast(right, HugeInt)
+        Dim int2 As HugeInt = TryCast(right, HugeInt)
         If int2 Is Nothing Then
             Try
                 int2 = CType(CStr(right), HugeInt)
@@ -281,8 +279,7 @@ Public Class HugeInt
         ' Multiplication is repeated addition that counts int2 down to "1". A zero operand would
         ' never reach 1, so it returns early.
         Dim int1 As New HugeInt(CType(left, String))
-        Dim int2 As New HugeInt()
-        int2 = TryCast(right, HugeInt)
+        Dim int2 As HugeInt = TryCast(right, HugeInt)
         If int2 Is Nothing Then
             Try
                 int2 = CType(CStr(right), HugeInt)
@@ -350,8 +347,7 @@ Public Class HugeInt
     ''' </summary>
     Overloads Shared Operator ^(ByVal left As HugeInt, ByVal right As Object) As HugeInt
         Dim int1 As New HugeInt(CType(left, String))
-        Dim int2 As New HugeInt()
-        int2 = TryCast(right, HugeInt)
+        Dim int2 As HugeInt = TryCast(right, HugeInt)
         If int2 Is Nothing Then
             Try
                 int2 = CType(CStr(right), HugeInt)
@@ -451,8 +447,7 @@ Public Class HugeInt
     Overloads Shared Operator /(ByVal left As HugeInt, ByVal right As HugeInt) As HugeInt
         Dim int1 As New HugeInt(CType(left, String))
         Dim quotient As New HugeInt("0")
-        Dim int2 As New HugeInt()
-        int2 = New HugeInt(CType(right, String))
+        Dim int2 As New HugeInt(CType(right, String))
         If int2 Is Nothing Then
             Try
                 int2 = right
